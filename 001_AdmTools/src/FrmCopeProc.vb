@@ -409,6 +409,8 @@ Public Class FrmCopeProc
 
         BuildDataTableClientes(myDtClientes)
         DtPos = oDados.LerClientesAc(sBnc, sDatalimite, sPaisPRT)
+        ' A closing row of no country makes the loop add the last country's total too.
+        DtPos.Rows.Add("&&F", 0, "")
 
         ' Totals are summed only over consecutive rows with the same Pais, so LerClientesAc must
         ' return rows ordered by country. "&&T" marks that no country has been read yet.
@@ -424,6 +426,7 @@ Public Class FrmCopeProc
                 End If
                 dTotalPais = dr("Total")
                 sPaisAtu = dr("Pais")
+                sMoedaAtu = dr("Moeda")
             Else
                 dTotalPais += dr("Total")
                 sPaisAtu = dr("Pais")
@@ -440,6 +443,8 @@ Public Class FrmCopeProc
         Dim sMoedaAtu As String = ""
         BuildDataTableClientes(myDtFornecedores)
         DtPos = oDados.LerFornecedoresAc(sBnc, sDatalimite, sPaisPRT)
+        ' A closing row of no country makes the loop add the last country's total too.
+        DtPos.Rows.Add("&&F", 0, "")
 
         ' Same grouping as the clients: LerFornecedoresAc must return rows ordered by Pais.
         For Each dr As DataRow In DtPos.Rows
@@ -453,6 +458,7 @@ Public Class FrmCopeProc
                 End If
                 dTotalPais = dr("Total")
                 sPaisAtu = dr("Pais")
+                sMoedaAtu = dr("Moeda")
             Else
                 dTotalPais += dr("Total")
                 sPaisAtu = dr("Pais")

@@ -286,12 +286,10 @@ Public Class Cristal2013
     ''' so ExecutaMapa goes on to the output.
     ''' </summary>
     Private Function AtribuirParametros() As Boolean
-        Dim nParametro As Integer = 0
-
+        Dim sTipo As String
 
         Try
             For Each parameterField As CrystalDecisions.Shared.ParameterField In myMapa.ParameterFields
-                nParametro = nParametro + 1
                 Dim row() As DataRow
                 Try
                     row = myMapaParametros.Select("Parametro='" & parameterField.Name.ToUpper & "' ")
@@ -299,72 +297,32 @@ Public Class Cristal2013
                     row = Nothing
                 End Try
 
-                MsgBox(row(0).Item("vNumero"))
-
+                ' The columns that hold this kind of value: vNumero, vData, vTexto or vBoolean, and
+                ' the v1 column of the same kind for the upper end of a range.
                 Select Case parameterField.ParameterValueType()
-
-                    Case CrystalDecisions.Shared.ParameterValueKind.NumberParameter
-
-                        If parameterField.PromptingType = CrystalDecisions.Shared.DiscreteOrRangeKind.RangeValue Then
-                            If parameterField.EnableAllowMultipleValue Then
-                                parameterField.CurrentValues.AddValue(100.0)
-                            Else
-                                parameterField.CurrentValues.AddRange(0.0, 100.0, CrystalDecisions.Shared.RangeBoundType.BoundInclusive, CrystalDecisions.Shared.RangeBoundType.BoundInclusive)
-                            End If
-                        ElseIf parameterField.PromptingType = CrystalDecisions.Shared.DiscreteOrRangeKind.DiscreteValue Then
-                            parameterField.CurrentValues.AddValue(row(0).Item("vNumero"))
-                        Else
-                            ' For fields that accept both discrete and range values, every row
-                            ' with the same name adds one value. Three rows give three values.
-                            For Each linha As DataRow In row
-                                parameterField.CurrentValues.AddValue(linha.Item("vNumero"))
-                            Next
-                        End If
-
-                    Case CrystalDecisions.Shared.ParameterValueKind.CurrencyParameter
-                        parameterField.CurrentValues.AddValue(2)
-
+                    Case CrystalDecisions.Shared.ParameterValueKind.NumberParameter, CrystalDecisions.Shared.ParameterValueKind.CurrencyParameter
+                        sTipo = "Numero"
                     Case CrystalDecisions.Shared.ParameterValueKind.BooleanParameter
-                        parameterField.CurrentValues.AddValue(True)
-
-
-                    Case CrystalDecisions.Shared.ParameterValueKind.DateParameter
-
-                        parameterField.CurrentValues.AddValue(Now)
-
-
+                        sTipo = "Boolean"
+                    Case CrystalDecisions.Shared.ParameterValueKind.DateParameter, CrystalDecisions.Shared.ParameterValueKind.DateTimeParameter, CrystalDecisions.Shared.ParameterValueKind.TimeParameter
+                        sTipo = "Data"
                     Case CrystalDecisions.Shared.ParameterValueKind.StringParameter
-
-
-                        If parameterField.PromptingType = CrystalDecisions.Shared.DiscreteOrRangeKind.RangeValue Then
-                            If parameterField.EnableAllowMultipleValue Then
-                                parameterField.CurrentValues.AddRange("100337120", "100337120", CrystalDecisions.Shared.RangeBoundType.BoundInclusive, CrystalDecisions.Shared.RangeBoundType.BoundInclusive)
-                            Else
-                                parameterField.CurrentValues.AddRange("100337120", "100337120", CrystalDecisions.Shared.RangeBoundType.BoundInclusive, CrystalDecisions.Shared.RangeBoundType.BoundInclusive)
-                            End If
-
-                        Else
-                            If parameterField.EnableAllowMultipleValue Then
-                                parameterField.CurrentValues.AddValue(1)
-                                parameterField.CurrentValues.AddValue(2)
-                                parameterField.CurrentValues.AddValue(3)
-                            Else
-                                parameterField.CurrentValues.AddValue(myMapaParametros.Rows(nParametro).Item("vTexto"))
-                            End If
-                        End If
-
-                    Case CrystalDecisions.Shared.ParameterValueKind.DateTimeParameter
-
-
-                        parameterField.CurrentValues.AddValue(Now)
-
-                    Case CrystalDecisions.Shared.ParameterValueKind.TimeParameter
-                        parameterField.CurrentValues.AddValue(Now)
-
+                        sTipo = "Texto"
                     Case Else
                         MsgBox("parameterField.ParameterValueType=" & parameterField.ParameterValueType, MsgBoxStyle.OkOnly)
+                        Continue For
                 End Select
 
+                ' One value a row. A parameter that allows several values takes every row with its
+                ' name; any other takes the first.
+                For Each linha As DataRow In row
+                    If parameterField.PromptingType = CrystalDecisions.Shared.DiscreteOrRangeKind.RangeValue Then
+                        parameterField.CurrentValues.AddRange(linha.Item("v" & sTipo), linha.Item("v1" & sTipo), CrystalDecisions.Shared.RangeBoundType.BoundInclusive, CrystalDecisions.Shared.RangeBoundType.BoundInclusive)
+                    Else
+                        parameterField.CurrentValues.AddValue(linha.Item("v" & sTipo))
+                    End If
+                    If Not parameterField.EnableAllowMultipleValue Then Exit For
+                Next
             Next
         Catch ex As Exception
             MsgBox(ex.Message.ToString(), MsgBoxStyle.OkOnly)
@@ -699,7 +657,7 @@ Public Class Cristal2013
                                             Exit For
                                         End If
                                     ElseIf TypeName(cnt) = "ComboBox" Then
-                                        If cnt.Name = "tb_" & parameterField.Name Then
+                                        If cnt.Name = "cb_" & parameterField.Name Then
 
                                             valor = cnt.text
 

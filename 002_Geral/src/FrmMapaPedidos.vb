@@ -101,7 +101,7 @@ Public Class FrmMapaPedidos
         ' Its controls take the suffix "_1".
         CriarLabel(sTitulo & "_1", " até ", 1)
         CriarTXT(sTitulo & "_1", "", 1, sTexto1)
-        If Not sLista1 = "" Then CriarBotao(sTitulo + "_1", 1, sLista)
+        If Not sLista1 = "" Then CriarBotao(sTitulo + "_1", 1, sLista1)
       Case TipoCampo.nu_TextBox
       Case TipoCampo.Data
         CriarLabel(sTitulo, sNome, 0)

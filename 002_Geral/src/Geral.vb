@@ -14,9 +14,7 @@ Imports System.Management
 Public Class ini
     Private myPercurso As String
     ' Necessário para weitrprivateProfileString
-    Private Declare Unicode Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
     ' necessário para getprivateProfilestring
-    Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
     Public WriteOnly Property FicheiroIni() As String
         Set(ByVal value As String)
             myPercurso = value
@@ -172,7 +170,8 @@ End Class
 
 Public Class Licenca
 
-    Private Const Lig As String = "Data Source=203.0.113.10;Initial Catalog=isiLic;Persist Security Info=True;User ID=sa;Password=<password>"
+    ' The licence server's connection; the environment variable LICENCA_LIGACAO replaces it.
+    Private Shared ReadOnly Lig As String = If(Environment.GetEnvironmentVariable("LICENCA_LIGACAO"), "Data Source=203.0.113.10;Initial Catalog=isiLic;Persist Security Info=True;User ID=sa;Password=<password>")
     Public WriteOnly Property Aplicacao As Integer
         Set(ByVal value As Integer)
             myCodigoAplicacao = value
@@ -379,7 +378,7 @@ Public Class Licenca
             sSql = sSql & " VALUES(N'" & myCpuId & "',"
             sSql = sSql & " N'" & myMotherBoardId & "',"
             sSql = sSql & " N'" & myHdId & "',"
-            sSql = sSql & " CONVERT(DATETIME, '" & Year(Now) & "-" & Month(Now) & "-" & Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "', 102), "
+            sSql = sSql & " CONVERT(DATETIME, '" & Year(Now) & "-" & Month(Now) & "-" & DateAndTime.Day(Now) & " " & Hour(Now) & ":" & Minute(Now) & ":" & Second(Now) & "', 102), "
             sSql = sSql & myCodigoAplicacao & ", "
             sSql = sSql & " N'" & myVersaoApp & "', '" & GetVersaoOS() & "')"
             GravaAcesso = oAcesso.ExecutaSql(sSql)

@@ -230,6 +230,8 @@ Public Class Mail
             If sBcc.Trim > "" Then
                 Message.Bcc.Add(sBcc.ToString)
             End If
+            ' The configured Bcc also gets every message.
+            If ptr_Email_bcc.Trim > "" Then Message.Bcc.Add(ptr_Email_bcc)
 
 
             Message.Subject = sAssunto.ToString
@@ -351,6 +353,8 @@ Public Class Mail
             If sBcc.Trim > "" Then
                 Message.Bcc.Add(sBcc.ToString)
             End If
+            ' The configured Bcc also gets every message.
+            If ptr_Email_bcc.Trim > "" Then Message.Bcc.Add(ptr_Email_bcc)
 
             Message.Subject = sAssunto.ToString
             Message.IsBodyHtml = bHtml

@@ -25,6 +25,8 @@ Public Class cl_SqlConnection
             .sBaseDados = sDatabase
         }
         myfrmSql.ShowDialog()
+        ' True when the user confirmed, False when the dialog was left with Sair.
+        Connection_Show = myfrmSql.Saida <> -1
         If myfrmSql.Saida <> -1 Then
             myini.Escrever("SQL", "Servidor", myfrmSql.cb_Servidor.Text.ToString, False)
             myini.Escrever("SQL", "Empresa", myfrmSql.cb_BaseDeDados.Text.ToString, False)
@@ -36,7 +38,7 @@ Public Class cl_SqlConnection
         myfrmSql = Nothing
         [myBase] = Nothing
 
-        Return True
+        Return Connection_Show
 
     End Function
 

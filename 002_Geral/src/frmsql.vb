@@ -81,7 +81,12 @@ Public Class frmSql
             ' The first server is preselected so a data source exists even if the user never picks
             ' one.
             If cb_Servidor.Items.Count > 0 Then cb_Servidor.SelectedIndex = 0
+        Catch Exp As System.Exception
+            ' A failed server browse must not hide the saved values below.
+            dt = Nothing
+        End Try
 
+        Try
             ' Order matters: the login must be set before listing databases, and the database name
             ' after, because listing clears the list.
             If sServidor.Trim() > "" Then

@@ -61,7 +61,10 @@ Public Module TSql
 
     Function StartsNew(t As Tk, cur As List(Of Tk)) As Boolean
         Dim f = cur(0).T.ToUpperInvariant()
-        If t.W("SELECT") Then Return {"SET", "EXEC", "EXECUTE", "SELECT", "UPDATE", "DELETE"}.Contains(f) AndAlso Not cur.Last().W("UNION", "ALL", "EXCEPT", "INTERSECT")
+        If t.W("SELECT") Then
+            Return ({"SET", "EXEC", "EXECUTE", "SELECT", "UPDATE", "DELETE"}.Contains(f) OrElse (f = "INSERT" AndAlso cur.Any(Function(x) x.W("VALUES")))) AndAlso
+                Not cur.Last().W("UNION", "ALL", "EXCEPT", "INTERSECT")
+        End If
         If t.W("SET") Then Return f <> "UPDATE"
         Return t.W("INSERT", "UPDATE", "DELETE", "CREATE", "DROP", "ALTER", "EXEC", "EXECUTE", "BEGIN", "COMMIT", "ROLLBACK", "TRUNCATE")
     End Function

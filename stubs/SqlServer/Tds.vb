@@ -105,7 +105,10 @@ Public Module TdsTypes
         Select Case c.Type
             Case INTN : Return Convert.ToInt64(v, ic)
             Case BITN : Return Convert.ToBoolean(If(TypeOf v Is String, Convert.ToInt64(v, ic), v), ic)
-            Case MONEYN, DECIMALN : Return Math.Round(Convert.ToDecimal(v, ic), If(c.Type = MONEYN, 4, CInt(c.Scale)))
+            Case MONEYN, DECIMALN
+                Dim d = Math.Round(Convert.ToDecimal(v, ic), If(c.Type = MONEYN, 4, CInt(c.Scale)))
+                If c.Type = MONEYN AndAlso Math.Abs(d) > 922337203685477D Then Throw New SqlError(8115, "Arithmetic overflow error converting expression to data type money.")
+                Return d
             Case FLTN : Return Convert.ToDouble(v, ic)
             Case DATETIMN : Return If(TypeOf v Is DateTime, v, ParseDate(Txt(v)))
             Case NVARCHAR : Return Txt(v)

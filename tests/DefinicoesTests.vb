@@ -1,0 +1,42 @@
+''' <summary>
+''' The settings dialogs of the library: eMail (frmMailConfig) and Api 100C (Sage100C).
+''' </summary>
+Public Class DefinicoesTests
+    Inherits Teste
+
+    <Fact>
+    Public Sub Sage100c_GravaLeEConfirmarOuSair()
+        Dim sFicheiro As String = Path.Combine(Ajuda.PastaTemporaria(), "s.isi")
+        Dim oDef As New Geral.cl_Sage100c With {.FicheiroIni = sFicheiro, .PercursoSage = "/opt/sage", .PercursoLog = "/var/log/s", .Empresa = "DEMO", .User = "admin", .Password = "chave"}
+        oDef.Escrever()
+        Assert.DoesNotContain("chave", File.ReadAllText(sFicheiro))
+        Dim oLida As New Geral.cl_Sage100c With {.FicheiroIni = sFicheiro}
+        oLida.Ler()
+        Assert.Equal({"/opt/sage", "/var/log/s", "DEMO", "admin", "chave"}, {oLida.PercursoSage, oLida.PercursoLog, oLida.Empresa, oLida.User, oLida.Password})
+
+        ' Sair leaves the file as it was; Confirmar saves what the dialog shows.
+        Dim sAntes As String = File.ReadAllText(sFicheiro)
+        Dim sVisto As String = Nothing
+        Ajuda.QuandoAbrir(Of Geral.Sage100C)(Sub(f)
+                                                 sVisto = f.tb_Utilizador.Text & "|" & f.tb_Password.Text
+                                                 f.tb_Empresa.Text = "OUTRA"
+                                                 f.bt_Sair.PerformClick()
+                                             End Sub)
+        Using oForm As New Geral.Sage100C With {.FicheiroIni = sFicheiro}
+            oForm.ShowDialog()
+        End Using
+        Assert.Equal("admin|chave", sVisto)
+        Assert.Equal(sAntes, File.ReadAllText(sFicheiro))
+
+        Ajuda.QuandoAbrir(Of Geral.Sage100C)(Sub(f)
+                                                 f.tb_Empresa.Text = "OUTRA"
+                                                 f.bt_Confirmar.PerformClick()
+                                             End Sub)
+        Using oForm As New Geral.Sage100C With {.FicheiroIni = sFicheiro}
+            oForm.ShowDialog()
+        End Using
+        oLida.Ler()
+        Assert.Equal("OUTRA", oLida.Empresa)
+        Assert.Equal("chave", oLida.Password)
+    End Sub
+End Class

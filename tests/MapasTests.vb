@@ -1,0 +1,76 @@
+''' <summary>
+''' The report runner Geral.Cristal2013 on the sample report of the report engine's stand-in,
+''' and the request dialog's lookup button.
+''' </summary>
+Public Class MapasTests
+    Inherits Teste
+
+    Private ReadOnly sImpresso As String = Path.Combine(Path.GetTempPath(), "impressoras", "default.txt")
+
+    Private Function NovoMapa(ByVal sNome As String) As Geral.Cristal2013
+        If File.Exists(sImpresso) Then File.Delete(sImpresso)
+        Return New Geral.Cristal2013 With {
+            .PercursoMapa = Path.Combine(Ajuda.Raiz(), "stubs", "CrystalDecisions", "sample") & "/",
+            .NomeDoMapa = sNome,
+            .SqlServidor = "127.0.0.1", .SqlNomeBaseDados = "DEMO", .SqlUser = "sa", .SqlPassword = "segredo"}
+    End Function
+
+    <Fact>
+    Public Sub ExtraiMapa_ParaAImpressora_ComOQueOPedidoMostra()
+        Dim oMapa As Geral.Cristal2013 = NovoMapa("Vendas.rpt")
+        Dim sAno As String = Nothing
+        Ajuda.QuandoAbrir(Of Geral.FrmMapaPedidos)(Sub(f)
+                                                       sAno = f.Controls("tb_04Ano").Text
+                                                       f.Controls("tb_01Cliente").Text = "C042"
+                                                       CType(f.Controls("cb_03Loja"), ComboBox).SelectedIndex = 2
+                                                       f.Controls("tb_05Fornecedor").Text = "F001"
+                                                       f.Controls("tb_05Fornecedor_1").Text = "F009"
+                                                       CType(f.Controls("cb_06Estado"), ComboBox).SelectedIndex = 1
+                                                       f.bt_Impressora.PerformClick()
+                                                   End Sub)
+        Assert.True(oMapa.ExtraiMapa())
+
+        Assert.Equal(Now.Year.ToString, sAno)
+        Dim sTexto As String = File.ReadAllText(sImpresso)
+        Assert.Contains("Mapa de Vendas", sTexto)
+        Assert.Contains("servidor=127.0.0.1; base de dados=DEMO; utilizador=sa", sTexto)
+        Assert.Contains("Parâmetro 01Cliente = C042", sTexto)
+        Assert.Contains("Parâmetro 02Data = " & DateSerial(Now.Year, Now.Month, 1).ToString("yyyy-MM-dd"), sTexto)
+        Assert.Contains("Parâmetro 03Loja = 2", sTexto)
+        Assert.Contains("Parâmetro 04Ano = " & Now.Year, sTexto)
+        Assert.Contains("Parâmetro 05Fornecedor = F001 .. F009", sTexto)
+        Assert.Contains("Parâmetro 06Estado = Pendentes", sTexto)
+    End Sub
+
+    <Fact>
+    Public Sub ExecutaMapa_TomaOsValoresDeParametros()
+        Dim oMapa As Geral.Cristal2013 = NovoMapa("Vendas.rpt")
+        oMapa.Destino = Geral.Cristal2013.TipoDestino.Impressora
+        Dim p As DataTable = oMapa.Parametros
+        ' Row order differs from the report's on purpose: each parameter finds its own row.
+        p.Rows.Add("06ESTADO", Nothing, Nothing, "Satisfeitos")
+        p.Rows.Add("05FORNECEDOR", Nothing, Nothing, "F100", Nothing, Nothing, Nothing, "F200")
+        p.Rows.Add("04ANO", 2023)
+        p.Rows.Add("03LOJA", 1)
+        p.Rows.Add("02DATA", Nothing, New Date(2024, 3, 1))
+        p.Rows.Add("01CLIENTE", Nothing, Nothing, "C007")
+        Assert.True(oMapa.ExecutaMapa())
+
+        Dim sTexto As String = File.ReadAllText(sImpresso)
+        Assert.Contains("Parâmetro 01Cliente = C007", sTexto)
+        Assert.Contains("Parâmetro 02Data = 2024-03-01", sTexto)
+        Assert.Contains("Parâmetro 03Loja = 1", sTexto)
+        Assert.Contains("Parâmetro 04Ano = 2023", sTexto)
+        Assert.Contains("Parâmetro 05Fornecedor = F100 .. F200", sTexto)
+        Assert.Contains("Parâmetro 06Estado = Satisfeitos", sTexto)
+    End Sub
+
+    <Fact>
+    Public Sub Inicializar_FalsoParaUmMapaQueNaoExiste()
+        Dim lMensagens As New List(Of String)
+        Ajuda.FecharMensagem(lMensagens)
+        Assert.False(NovoMapa("NaoExiste.rpt").Inicializar())
+        Assert.Single(lMensagens)
+        Assert.True(NovoMapa("Vendas.rpt").Inicializar())
+    End Sub
+End Class

@@ -40,8 +40,9 @@ Public Module Ajuda
     ''' </summary>
     Public Sub QuandoAbrir(Of T As Form)(ByVal acao As Action(Of T), Optional ByVal sTipo As String = Nothing)
         Dim oTimer As New Timer With {.Interval = 50}
+        Dim lJaAbertas As List(Of T) = Application.OpenForms.OfType(Of T)().ToList
         AddHandler oTimer.Tick, Sub()
-                                    Dim oForm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso (sTipo Is Nothing OrElse f.GetType.Name = sTipo))
+                                    Dim oForm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso Not lJaAbertas.Contains(f) AndAlso (sTipo Is Nothing OrElse f.GetType.Name = sTipo))
                                     If oForm Is Nothing Then Return
                                     oTimer.Stop()
                                     oTimer.Dispose()
@@ -69,6 +70,22 @@ Public Module Ajuda
             sPasta = Path.GetDirectoryName(sPasta.TrimEnd("/"c))
         Loop
         Return sPasta
+    End Function
+
+    ''' <summary>
+    ''' What a user's double-click on a row (from 0) of the list's grid does.
+    ''' </summary>
+    Public Sub DuploClique(ByVal oGrelha As Control, ByVal iLinha As Integer)
+        Dim oTabela As DataGridView = oGrelha.Controls.OfType(Of DataGridView)().First()
+        GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oTabela, {New DataGridViewCellEventArgs(0, iLinha)})
+    End Sub
+
+    ''' <summary>
+    ''' Types into the filter bar over a column of the list's grid; returns the rows then shown.
+    ''' </summary>
+    Public Function Filtra(ByVal oGrelha As Control, ByVal sColuna As String, ByVal sTexto As String) As Integer
+        CType(oGrelha.Controls.Find("filter_" & sColuna, True)(0), TextBox).Text = sTexto
+        Return oGrelha.Controls.OfType(Of DataGridView)().First().Rows.Count
     End Function
 
     Public Function PortaLivre() As Integer

@@ -8,6 +8,7 @@ Public Class FrmMain
 
     Private Sub FrmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = sNomeAplicacao
+        AddHandler Application.Idle, AddressOf ReativaJanela
         mySession = New cl_sessao
         ' The same settings file that AcessoDados.ini_Ler builds.
         mySession.FicheiroIni = System.Environment.GetEnvironmentVariable("PUBLIC") + "\LORVENO\" + Application.ProductName + ".isi"
@@ -61,6 +62,15 @@ Public Class FrmMain
         mySession.NomeBaseDados = sBaseDados
         Return True
     End Function
+
+    ''' <summary>
+    ''' Under Mono a dialog that ends by hiding itself (the list, the SQL connection, the report
+    ''' request) leaves the window under it disabled: the newest visible window is enabled again.
+    ''' </summary>
+    Private Shared Sub ReativaJanela(sender As Object, e As EventArgs)
+        Dim oJanela As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+        If oJanela IsNot Nothing AndAlso Not oJanela.Enabled Then oJanela.Enabled = True
+    End Sub
 
     Private Sub mn_Cope_Click(sender As Object, e As EventArgs) Handles mn_Cope.Click
         Using oFrm As New FrmCopeProc

@@ -144,6 +144,9 @@ Module RotinasComuns
         MatrizTESSemana(5) += MyTable.Rows(0).Item("Semana5")
 
         sCAT = "02_99"
+        ' The 02_99 row itself is saved: the 02_02 row, saved under 02_99, would carry its own Ord
+        ' into the key and the update would fail.
+        MyTable = dados.LerUmValorTES(sData, sCAT)
         MyTable.Rows(0).Item("Semana1") = MatrizTESSemana(1)
         MyTable.Rows(0).Item("Semana2") = MatrizTESSemana(2)
         MyTable.Rows(0).Item("Semana3") = MatrizTESSemana(3)

@@ -171,7 +171,7 @@ End Class
 Public Class Licenca
 
     ' The licence server's connection; the environment variable LICENCA_LIGACAO replaces it.
-    Private Shared ReadOnly Lig As String = If(Environment.GetEnvironmentVariable("LICENCA_LIGACAO"), "Data Source=203.0.113.10;Initial Catalog=isiLic;Persist Security Info=True;User ID=sa;Password=<password>")
+    Private ReadOnly Lig As String = If(Environment.GetEnvironmentVariable("LICENCA_LIGACAO"), "Data Source=203.0.113.10;Initial Catalog=isiLic;Persist Security Info=True;User ID=sa;Password=<password>")
     Public WriteOnly Property Aplicacao As Integer
         Set(ByVal value As Integer)
             myCodigoAplicacao = value

@@ -174,9 +174,9 @@ Public Class BaseDeDados
         End Using
     End Sub
 
-    Public Function Le(ByVal sSql As String) As DataTable
+    Public Function Le(ByVal sSql As String, Optional ByVal sBaseDados As String = "DEMO") As DataTable
         Le = New DataTable
-        Using oAdaptador As New SqlClient.SqlDataAdapter(sSql, Ligacao())
+        Using oAdaptador As New SqlClient.SqlDataAdapter(sSql, Ligacao(sBaseDados))
             oAdaptador.Fill(Le)
         End Using
     End Function

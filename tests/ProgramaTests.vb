@@ -186,4 +186,82 @@ Public Class ProgramaTests
             "20240331|50.0000|EUR|N2011|P|ESP|20240430"}
         Assert.Equal(lEsperados.Select(Function(s) s.Replace(".0000", "")), lRegistos.Select(Function(r) Campos(r).Replace(".0000", "")))
     End Sub
+    ''' <summary>
+    ''' Fills the SQL connection dialog as a user does: server, user, password (leaving the box
+    ''' lists the server's databases), then the database, and Confirmar.
+    ''' </summary>
+    Private Sub PreencheLigacao(ByVal lBases As List(Of String))
+        Ajuda.QuandoAbrir(Of Geral.frmSql)(Sub(f)
+                                               f.cb_Servidor.Text = "127.0.0.1," & oBd.Porta
+                                               f.campo_username.Text = "sa"
+                                               f.campo_password.Focus()
+                                               f.campo_password.Text = "segredo"
+                                               f.cb_BaseDeDados.Focus()
+                                               lBases.AddRange(f.cb_BaseDeDados.Items.Cast(Of String))
+                                               f.cb_BaseDeDados.Text = "DEMO"
+                                               f.btConfirmar.PerformClick()
+                                           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Ligacao_GravaEMostraOQueGravou()
+        Dim lBases As New List(Of String)
+        PreencheLigacao(lBases)
+        Assert.True(New Geral.cl_SqlConnection().Connection_Show(sIni))
+        Assert.Equal({"DEMO", "isiLic"}, lBases)
+        Dim oIni As New Geral.ini With {.FicheiroIni = sIni}
+        Assert.NotEqual("segredo", oIni.Ler("SQL", "Password"))
+        Dim sLigacao As String = "", sServidor As String = "", sUser As String = "", sPassword As String = "", sBase As String = ""
+        Assert.True(New Geral.Base().LigacaoBaseDados(sLigacao, sServidor, sUser, sPassword, sBase, sIni))
+        Assert.Equal("segredo|DEMO", sPassword & "|" & sBase)
+
+        ' Opened again, it shows what was saved even though the server browse fails here; Sair
+        ' leaves the file as it was.
+        Dim sAntes As String = File.ReadAllText(sIni)
+        Dim sVisto As String = Nothing
+        Ajuda.QuandoAbrir(Of Geral.frmSql)(Sub(f)
+                                               sVisto = String.Join("|", f.cb_Servidor.Text, f.campo_username.Text, f.campo_password.Text, f.cb_BaseDeDados.Text)
+                                               f.cb_Servidor.Text = "outro"
+                                               f.btSair.PerformClick()
+                                           End Sub)
+        Assert.False(New Geral.cl_SqlConnection().Connection_Show(sIni))
+        Assert.Equal("127.0.0.1," & oBd.Porta & "|sa|segredo|DEMO", sVisto)
+        Assert.Equal(sAntes, File.ReadAllText(sIni))
+    End Sub
+
+    <Fact>
+    Public Sub Licenca_RecusadaPeloServidorDeLicencas()
+        Dim oLicenca As New Geral.Licenca With {.Aplicacao = 63, .VersaoApp = "1.0.0.0", .bNaoPedeLicenca = True}
+        Assert.False(oLicenca.VerificaLicenca())
+        Assert.False(oLicenca.Info())
+        Assert.Equal("Não foi possivel encontrar a licença.", oLicenca.Mensagem)
+        ' The access was recorded on the stand-in, and no equipment was registered.
+        Assert.Equal(1, oBd.Le("SELECT COUNT(*) FROM isi_Acesso WHERE Aplicacao_Id = 63", "isiLic").Rows(0)(0))
+        Assert.Equal(0, oBd.Le("SELECT COUNT(*) FROM isi_Equipamentos", "isiLic").Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub FrmMain_LigaRegistaCriaTabelasEFechaSemLicenca()
+        ' With nothing configured the connection dialog opens; then the licence asks for its
+        ' password, gets none, and the program shows why and closes.
+        PreencheLigacao(New List(Of String))
+        Dim lMensagens As New List(Of String)
+        Ajuda.QuandoAbrir(Of Form)(Sub(f)
+                                       lMensagens.Add(f.Text)
+                                       Ajuda.FecharMensagem(lMensagens)
+                                       f.Close()
+                                   End Sub, "Form")
+        Dim oMain As New AdmTools.FrmMain
+        oMain.Show()
+        Application.DoEvents()
+
+        Assert.Equal({"Licenciamento", "Adm Tools"}, lMensagens)
+        Assert.False(oMain.Visible)
+        Assert.False(AdmTools.mySession.Licenciado)
+        Assert.True(AdmTools.mySession.VersaoDemo)
+        Assert.Equal("DEMO", AdmTools.mySession.NomeBaseDados)
+        Assert.Equal(1, oBd.Le("SELECT COUNT(*) FROM isi_sistema WHERE Numero = 63").Rows(0)(0))
+        Dim lTabelas = oBd.Le("SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))
+        Assert.Subset(lTabelas.ToHashSet, New HashSet(Of String) From {"velvovo_TES_Valores_New", "velvovo_COPE_Bancos", "velvovo_COPE_Pais_iso3166"})
+    End Sub
 End Class

@@ -16,7 +16,7 @@ Public Class FrmMain
         ' Until the connection opens, the connection dialog is shown; Sair there ends the program.
         Do Until Ligar()
             If Not New cl_SqlConnection().Connection_Show(mySession.FicheiroIni) Then
-                Me.Close()
+                Fechar()
                 Exit Sub
             End If
         Loop
@@ -36,8 +36,17 @@ Public Class FrmMain
         mySession.VersaoDemo = Not mySession.Licenciado
         If Not mySession.Licenciado Then
             MsgBox(oLicenca.Mensagem, MsgBoxStyle.Critical, sNomeAplicacao)
-            Me.Close()
+            Fechar()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Closes the window. Under Mono the connection dialog, which hides itself, leaves this window
+    ''' disabled, and a disabled window does not close.
+    ''' </summary>
+    Private Sub Fechar()
+        Enabled = True
+        Close()
     End Sub
 
     ''' <summary>

@@ -595,11 +595,11 @@ Public Class Cristal2013
 
                             If TypeName(cnt) = "DateTimePicker" Then
                                 If cnt.Name = "dt_" & parameterField.Name Then
-                                    ' The picker text is converted to Date using the current
-                                    ' culture. When no picker matches, data keeps today's date
+                                    ' The picker's value (Mono gives no text once the dialog has
+                                    ' ended). When no picker matches, data keeps today's date
                                     ' from its declaration, or the date read for an earlier date
                                     ' parameter.
-                                    data = cnt.text
+                                    data = cnt.Value
                                     Exit For
                                 End If
                             End If

@@ -136,7 +136,8 @@ Public Class ProgramaTests
                        "VlRegul", d(4), "VlDesc", d(5), "BncEmp", "B1", "Moeda", d(6), "NVias", 0, "AreaG", 6, "NatConta", 1, "SinalCt", 2)
         Next
         ' Invoices before the month's end, which make the positions.
-        For Each d In {New Object() {2, "C1", 1, 1000D, "EUR"}, New Object() {2, "C2", 2, 1000D, "USD"}, New Object() {1, "F1", 3, 250D, "EUR"}}
+        ' France has one row only, the receipt, so its position shows whether it keeps its own currency.
+        For Each d In {New Object() {2, "C1", 1, 2000D, "EUR"}, New Object() {1, "F1", 3, 250D, "EUR"}}
             oBd.Insere("docgccab", "TpTerc", d(0), "TpDoc", "FA", "Serie", "A", "NumDoc", d(2), "Terceiro", d(1), "Data", New Date(2024, 2, 20), "TotDocMB", d(3),
                        "Moeda", d(4), "NVias", 0, "AreaG", 4, "NatConta", 0, "SinalCt", 1)
         Next
@@ -181,8 +182,8 @@ Public Class ProgramaTests
             "20240305|1500.0000|EUR|A1010|E|ESP|ESP_ESX1",
             "20240310|800.0000|USD|A1010|E|FRA|FRA_FR22",
             "20240312|300.0000|EUR|A1010|S|ESP|ESP_ESF9",
-            "20240331|501.0000|EUR|N2011|P|ESP|20240430",
-            "20240331|200.0000|USD|N1011|P|FRA|20240430",
+            "20240331|499.0000|EUR|N1011|P|ESP|20240430",
+            "20240331|800.0000|USD|N2011|P|FRA|20240430",
             "20240331|50.0000|EUR|N2011|P|ESP|20240430"}
         Assert.Equal(lEsperados.Select(Function(s) s.Replace(".0000", "")), lRegistos.Select(Function(r) Campos(r).Replace(".0000", "")))
     End Sub

@@ -54,22 +54,11 @@ Public Class FrmMain
     ''' or the server does not answer.
     ''' </summary>
     Private Function Ligar() As Boolean
-        Dim sLigacao As String = String.Empty
-        Dim sServidor As String = String.Empty
-        Dim sUser As String = String.Empty
-        Dim sPassword As String = String.Empty
-        Dim sBaseDados As String = String.Empty
         Try
-            If Not New Base().LigacaoBaseDados(sLigacao, sServidor, sUser, sPassword, sBaseDados, mySession.FicheiroIni) Then Return False
+            Return New Base().LigacaoBaseDados(mySession.ConnectionString, mySession.Servidor, mySession.SqlUser, mySession.SqlPassword, mySession.NomeBaseDados, mySession.FicheiroIni)
         Catch ex As Exception
             Return False
         End Try
-        mySession.ConnectionString = sLigacao
-        mySession.Servidor = sServidor
-        mySession.SqlUser = sUser
-        mySession.SqlPassword = sPassword
-        mySession.NomeBaseDados = sBaseDados
-        Return True
     End Function
 
     ''' <summary>

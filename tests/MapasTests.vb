@@ -19,8 +19,10 @@ Public Class MapasTests
     Public Sub ExtraiMapa_ParaAImpressora_ComOQueOPedidoMostra()
         Dim oMapa As Geral.Cristal2013 = NovoMapa("Vendas.rpt")
         Dim sAno As String = Nothing
+        Dim iLoja As Integer
         Ajuda.QuandoAbrir(Of Geral.FrmMapaPedidos)(Sub(f)
                                                        sAno = f.Controls("tb_04Ano").Text
+                                                       iLoja = CType(f.Controls("cb_03Loja"), ComboBox).SelectedIndex
                                                        f.Controls("tb_01Cliente").Text = "C042"
                                                        CType(f.Controls("cb_03Loja"), ComboBox).SelectedIndex = 2
                                                        f.Controls("tb_05Fornecedor").Text = "F001"
@@ -31,6 +33,8 @@ Public Class MapasTests
         Assert.True(oMapa.ExtraiMapa())
 
         Assert.Equal(Now.Year.ToString, sAno)
+        ' A combo without a default opens on its first item.
+        Assert.Equal(0, iLoja)
         Dim sTexto As String = File.ReadAllText(sImpresso)
         Assert.Contains("Mapa de Vendas", sTexto)
         Assert.Contains("servidor=127.0.0.1; base de dados=DEMO; utilizador=sa", sTexto)
@@ -40,6 +44,46 @@ Public Class MapasTests
         Assert.Contains("Parâmetro 04Ano = " & Now.Year, sTexto)
         Assert.Contains("Parâmetro 05Fornecedor = F001 .. F009", sTexto)
         Assert.Contains("Parâmetro 06Estado = Pendentes", sTexto)
+    End Sub
+
+    <Fact>
+    Public Sub ExtraiMapa_OsCombosAbremNoValorPorDefeitoECadaCampoTemASuaLinha()
+        Dim sPasta As String = Ajuda.PastaTemporaria() & "/"
+        File.WriteAllText(sPasta & "Pedido.rpt", "<report title=""Pedido""><connection server=""(local)"" database=""DEMO"" />" &
+            "<parameter name=""01Loja"" prompt=""01Loja"" kind=""Number""><default>0</default><default>1</default></parameter>" &
+            "<parameter name=""02Pais"" prompt=""02Pais"" kind=""String""><default>AZO</default><default>PRT</default></parameter>" &
+            "<parameter name=""03Nota"" prompt=""03Nota"" kind=""String"" /></report>")
+        File.WriteAllText(sPasta & "Pedido.txt", "[01Loja]" & vbLf & "ValorPorDefeito=Porto" & vbLf & "Lista=Lisboa;Porto" & vbLf & "[02Pais]" & vbLf & "ValorPorDefeito=PRT" & vbLf)
+        Dim oMapa As Geral.Cristal2013 = NovoMapa("Pedido.rpt")
+        oMapa.PercursoMapa = sPasta
+        Dim lTopos As New List(Of Integer)
+        Ajuda.QuandoAbrir(Of Geral.FrmMapaPedidos)(Sub(f)
+                                                       lTopos.AddRange({"lb_01Loja", "lb_02Pais", "lb_03Nota"}.Select(Function(n) f.Controls(n).Top))
+                                                       f.Controls("tb_03Nota").Text = "urgente"
+                                                       f.bt_Impressora.PerformClick()
+                                                   End Sub)
+        Assert.True(oMapa.ExtraiMapa())
+
+        Assert.Equal({30, 60, 90}, lTopos)
+        Dim sTexto As String = File.ReadAllText(sImpresso)
+        Assert.Contains("Parâmetro 01Loja = 1", sTexto)
+        Assert.Contains("Parâmetro 02Pais = PRT", sTexto)
+        Assert.Contains("Parâmetro 03Nota = urgente", sTexto)
+    End Sub
+
+    <Fact>
+    Public Sub ExtraiMapa_SemLigacaoTerminaComFalso()
+        Dim oMapa As Geral.Cristal2013 = NovoMapa("Vendas.rpt")
+        oMapa.SqlPassword = ""
+        oMapa.FicheiroIni = Path.Combine(Ajuda.PastaTemporaria(), "vazio.isi")
+        Dim lEventos As New List(Of String)
+        AddHandler oMapa.Mapa_Progresso, Sub(s) lEventos.Add(s)
+        AddHandler oMapa.Mapa_Termina, Sub(b) lEventos.Add("Termina:" & b)
+        Dim lMensagens As New List(Of String)
+        Ajuda.FecharMensagem(lMensagens)
+        Assert.False(oMapa.ExtraiMapa())
+        Assert.Single(lMensagens)
+        Assert.Equal({"Abrir Mapa", "Ligar o mapa a base de dados", "Termina:False"}, lEventos)
     End Sub
 
     <Fact>

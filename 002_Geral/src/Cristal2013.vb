@@ -207,6 +207,7 @@ Public Class Cristal2013
             End If
             RaiseEvent Mapa_Progresso("Ligar o mapa a base de dados")
             If Not LigarMapa() Then
+                RaiseEvent Mapa_Termina(False)
                 Return False
             End If
 
@@ -432,6 +433,7 @@ Public Class Cristal2013
                     ' computed default.
                     If parameterField.DefaultValues.Count > 0 Then
 
+                        sValorPorDefeito = CalculaValorPorDefeito(myIni.Ler(parameterField.Name, "ValorPorDefeito", False))
                         sLista = myIni.Ler(parameterField.Name, "Lista", False)
 
                         ' do tipo combo
@@ -498,8 +500,7 @@ Public Class Cristal2013
 
                                 End If
 
-                                frm.CriarLabel(myParametros(i), parameterField.PromptText.ToString, 0)
-                                frm.CriarCombo(myParametros(i), parameterField.PromptText.ToString, Valores, 250)
+                                frm.CriarCampos(myParametros(i), parameterField.PromptText.ToString, FrmMapaPedidos.TipoCampo.Combo, sValorPorDefeito, "", String.Join(";", Valores), "")
 
                                 Valores = Nothing
 

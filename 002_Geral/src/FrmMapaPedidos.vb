@@ -118,6 +118,11 @@ Public Class FrmMapaPedidos
 
         ' lb1_left (250) is passed as the combo width, not as a position.
         CriarCombo(sTitulo, sNome, Lista, lb1_left)
+        ' Opens on sTexto when the list holds it. Mono fills a bound combo once it has a BindingContext;
+        ' setting an item that it does not hold would leave it empty.
+        Dim oCombo As ComboBox = CType(Controls("cb_" & sTitulo), ComboBox)
+        oCombo.BindingContext = BindingContext
+        If oCombo.Items.Contains(sTexto) Then oCombo.SelectedItem = sTexto
 
     End Select
     LinhaNumero += 1

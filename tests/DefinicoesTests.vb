@@ -28,8 +28,17 @@ Public Class DefinicoesTests
         Assert.Equal("admin|chave", sVisto)
         Assert.Equal(sAntes, File.ReadAllText(sFicheiro))
 
+        ' The button beside Percurso Log picks the folder; Cancel keeps what is typed.
+        Dim sPastaLog As String = Ajuda.PastaTemporaria()
+        Dim sDepoisDeCancelar As String = Nothing
         Ajuda.QuandoAbrir(Of Geral.Sage100C)(Sub(f)
                                                  f.tb_Empresa.Text = "OUTRA"
+                                                 f.EscolheDirectoria.SelectedPath = sPastaLog
+                                                 Ajuda.QuandoAbrir(Of Form)(Sub(d) d.CancelButton.PerformClick(), "DialogForm")
+                                                 f.Button1.PerformClick()
+                                                 sDepoisDeCancelar = f.tb_Log.Text
+                                                 Ajuda.QuandoAbrir(Of Form)(Sub(d) d.AcceptButton.PerformClick(), "DialogForm")
+                                                 f.Button1.PerformClick()
                                                  f.bt_Confirmar.PerformClick()
                                              End Sub)
         Using oForm As New Geral.Sage100C With {.FicheiroIni = sFicheiro}
@@ -37,6 +46,8 @@ Public Class DefinicoesTests
         End Using
         oLida.Ler()
         Assert.Equal("OUTRA", oLida.Empresa)
+        Assert.Equal("/var/log/s", sDepoisDeCancelar)
+        Assert.Equal(sPastaLog, oLida.PercursoLog)
         Assert.Equal("chave", oLida.Password)
     End Sub
 End Class

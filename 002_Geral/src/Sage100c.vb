@@ -68,6 +68,12 @@ Public Class Sage100C
                 tb_Percurso.Text = EscolheDirectoria.SelectedPath
             End If
     End Sub
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        ' The log folder, picked in the same dialog. Cancelling leaves the current path unchanged.
+        If EscolheDirectoria.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            tb_Log.Text = EscolheDirectoria.SelectedPath
+        End If
+    End Sub
     Private Sub bt_Sair_Click(sender As Object, e As EventArgs) Handles bt_Sair.Click
         Me.Close()
     End Sub

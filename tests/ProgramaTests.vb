@@ -145,13 +145,17 @@ Public Class ProgramaTests
         Dim sPasta As String = Ajuda.PastaTemporaria() & "/"
         Dim lMensagens As New List(Of String)
         Dim sPastaMostrada As String = Nothing
-        ' First with no folder, then with one; the folder is saved and shown at the next opening.
+        ' First with no folder, then with no year, then with both; the folder is saved and shown
+        ' at the next opening.
         Ajuda.QuandoAbrir(Of AdmTools.FrmCopeProc)(Sub(f)
                                                        f.Tb_Ano.Text = "2024"
                                                        f.Cb_Meses.SelectedIndex = 2
                                                        Ajuda.FecharMensagem(lMensagens)
                                                        f.Bt_Conf.PerformClick()
                                                        f.Tb_Folder.Text = sPasta
+                                                       f.Tb_Ano.Text = " "
+                                                       Ajuda.FecharMensagem(lMensagens)
+                                                       f.Bt_Conf.PerformClick()
                                                        f.Tb_Ano.Text = "2024"
                                                        f.Cb_Meses.SelectedIndex = 2
                                                        Ajuda.FecharMensagem(lMensagens)
@@ -169,7 +173,7 @@ Public Class ProgramaTests
             f.ShowDialog()
         End Using
 
-        Assert.Equal(2, lMensagens.Count)
+        Assert.Equal(3, lMensagens.Count)
         Assert.Equal(sPasta & "\", sPastaMostrada)
         Dim oXml As XDocument = XDocument.Load(Path.Combine(sPasta, "501234567_03_2024.xml"))
         Assert.Equal("501234567", oXml.Root.Element("controlo").Element("reportante").Element("npc").Value)

@@ -320,7 +320,7 @@ Public Class CL_Dados
         a = ops.ExecutaSql(sSql)
         ops = Nothing
 
-        Return True
+        Return a
 
 
     End Function

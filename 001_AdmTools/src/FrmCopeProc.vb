@@ -136,11 +136,15 @@ Public Class FrmCopeProc
             MsgBox("Pasta obrigatória!", MsgBoxStyle.Information, "Adm Tools")
             Exit Sub
         End If
+        ' The year is converted to Short below, so an empty or non-numeric year stops here.
+        If Not IsNumeric(Tb_Ano.Text) Then
+            MsgBox("Ano obrigatório!", MsgBoxStyle.Information, "Adm Tools")
+            Exit Sub
+        End If
 
         GravaLocal()
         ' DeterminaData must run before the position reads and the XML writing, because they use
-        ' sDataLimite, sDataRef and sDataVto. Tb_Ano.Text is converted to Short here, so an empty
-        ' or non-numeric year throws.
+        ' sDataLimite, sDataRef and sDataVto.
         DeterminaData(Tb_Ano.Text, Cb_Meses.SelectedIndex + 1)
         LerPosicaoClientes(Tb_Banco.Text, sDataLimite, sPaisPRT, dtClientes)
         LerPosicaoFornecedores(Tb_Banco.Text, sDataLimite, sPaisPRT, dtFornecedores)

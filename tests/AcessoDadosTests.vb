@@ -19,6 +19,8 @@ Public Class AcessoDadosTests
 
     <Fact>
     Public Sub DataTableSet_InsereEDepoisAtualizaAMesmaLinha()
+        ' One connection in the pool: each call must give its connection back.
+        oAcesso.ConectionString = oBd.Ligacao() & ";Max Pool Size=1;Connect Timeout=5"
         Assert.True(oAcesso.ExecutaSql("CREATE TABLE [dbo].[Saldos]( [Data] [DateTime] NOT NULL, [Ord] [nvarchar](15) NOT NULL, [Valor] [money] NULL, [Tipo] [smallint] NULL, " &
                                        "CONSTRAINT [PK_Saldos] PRIMARY KEY CLUSTERED ( [Data] ASC, [Ord] ASC )WITH (PAD_INDEX = OFF, ALLOW_PAGE_LOCKS = ON) ON [PRIMARY]) ON [PRIMARY]"))
         Dim sSql As String = "SELECT * FROM Saldos WHERE Data = Convert(DateTime, '2024-03-04', 102) and Ord='01_99'"
@@ -98,11 +100,16 @@ Public Class AcessoDadosTests
         Dim bLogo As Byte() = oBd.Le("SELECT Logotipo FROM isi_sistema WHERE Numero = 63").Rows(0)(0)
         Assert.Equal({&H89, &H50, &H4E, &H47}, bLogo.Take(4).Select(Function(b) CInt(b)))
         Assert.False(oAcesso.Logotipo_Add(sImagem & ".nao", 63))
+        ' A file that is no image.
+        File.WriteAllText(sImagem, "texto")
+        Dim oTarefa As Threading.Tasks.Task(Of Boolean) = Threading.Tasks.Task.Run(Function() oAcesso.Logotipo_Add(sImagem, 63))
+        Assert.True(oTarefa.Wait(10000))
+        Assert.False(oTarefa.Result)
     End Sub
 
     <Fact>
     Public Sub ArquivoDigital_DevolveOsMesmosBytes()
-        Dim oArquivo As New Geral.ArquivoDigital With {.ConnectionString = oBd.Ligacao()}
+        Dim oArquivo As New Geral.ArquivoDigital With {.ConnectionString = oBd.Ligacao() & ";Max Pool Size=1;Connect Timeout=5"}
         Dim sFicheiro As String = Path.Combine(Ajuda.PastaTemporaria(), "contrato.pdf")
         Dim bDados(20000) As Byte
         Call New Random(7).NextBytes(bDados)
@@ -114,6 +121,7 @@ Public Class AcessoDadosTests
         Dim sDevolvido As String = oArquivo.Arquivo_Get(lId)
         Assert.EndsWith("contrato.pdf", sDevolvido)
         Assert.Equal(bDados, File.ReadAllBytes(sDevolvido))
+        Assert.Equal("", oArquivo.Arquivo_Get(lId + 100))
         Assert.Equal("", oArquivo.Arquivo_Get(lId + 100))
     End Sub
 End Class

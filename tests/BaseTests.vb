@@ -49,5 +49,7 @@ Public Class BaseTests
         Assert.True(oLog.Log_escrever("", "do dia"))
         Dim sDoDia As String = Environment.GetEnvironmentVariable("PUBLIC") & "\isiLog_" & Date.Today.ToString("dd-MMM-yyyy") & ".txt"
         Assert.EndsWith(":do dia", File.ReadAllLines(sDoDia).Last)
+        ' A path where no file can be written.
+        Assert.False(oLog.Log_escrever(Ajuda.PastaTemporaria(), "nada"))
     End Sub
 End Class

@@ -128,6 +128,8 @@ Public Class AcessoDados
         Catch ex As Exception
             myMensagem = ex.Message.ToString
             Return False
+        Finally
+            Cn.Close()
         End Try
     End Function
 
@@ -166,14 +168,15 @@ Public Class AcessoDados
     End Function
 
     ''' <summary>
-    ''' The file is re-encoded by Imagem_To_Stream before it is stored. Errors from the database are
-    ''' not caught here and reach the caller.
+    ''' The file is re-encoded by Imagem_To_Stream before it is stored; a file that is no image
+    ''' returns False. Errors from the database are not caught here and reach the caller.
     ''' </summary>
     Public Function Logotipo_Add(ByVal sFileName As String, ByVal iAplication_Id As Integer) As Boolean
         Dim cn As New SqlConnection(myCs)
         If File.Exists(sFileName) = True Then
             Dim img As Integer = 1
             Dim myImage As Byte() = Imagem_To_Stream(sFileName)
+            If myImage Is Nothing Then Return False
 
             cn.Open()
             Dim cmd As SqlCommand = New SqlCommand("UPDATE  isi_sistema SET Logotipo =@img WHERE (Numero =" & iAplication_Id & ")", cn)
@@ -204,9 +207,11 @@ Public Class AcessoDados
                     Case Else
                         bmpImagem.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
                 End Select
+                bmpImagem.Dispose()
 
             Catch ex As Exception
-                Continue Do
+                myMensagem = ex.Message.ToString
+                Return Nothing
             End Try
             Exit Do
 
@@ -415,6 +420,7 @@ Public Class AcessoDados
         Catch ex As Exception
 
         End Try
+        ArquivoLeitura.Close()
 
         Return True
     End Function

@@ -142,6 +142,7 @@ Public Class ArquivoDigital
                 '########################################
                 '######   Erro na Rotina   ##############
                 '########################################
+                conn.Close()
                 Return 0
 
             End Try
@@ -190,6 +191,8 @@ Public Class ArquivoDigital
             Return line
 
         Else
+            dataReader.Close()
+            connection.Close()
             Return ""
         End If
 

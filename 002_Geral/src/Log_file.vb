@@ -34,7 +34,7 @@ Public Class Log_file
             objficheiro.WriteLine(Date.Now & ":" & sMensagem)
             objficheiro.Close()
             Return True
-        Catch ex As IO.IOException
+        Catch ex As Exception
             Return False
         End Try
     End Function

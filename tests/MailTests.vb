@@ -36,11 +36,11 @@ Public Class MailTests
 
         Dim sVisto As String = Nothing
         Ajuda.QuandoAbrir(Of Geral.frmMailConfig)(Sub(f)
-                                                      sVisto = String.Join("|", f.tb_servidor.Text, f.tb_porta.Text, f.cb_ssl.Checked, f.cb_RequerAutenticacao.Checked, f.tb_utilizador.Text, f.tb_password.Text, f.tb_de.Text, f.tb_bcc.Text)
+                                                      sVisto = String.Join("|", f.tb_servidor.Text, f.tb_porta.Text, f.cb_ssl.Checked, f.cb_RequerAutenticacao.Checked, f.tb_utilizador.Text, f.tb_password.Text, f.tb_password.Enabled, f.tb_de.Text, f.tb_bcc.Text)
                                                       f.Cancel_Button.PerformClick()
                                                   End Sub)
         oMail.Configurar()
-        Assert.Equal("127.0.0.1|2525|False|True|ana|s3gredo|de@exemplo.pt|arquivo@exemplo.pt", sVisto)
+        Assert.Equal("127.0.0.1|2525|False|True|ana|s3gredo|True|de@exemplo.pt|arquivo@exemplo.pt", sVisto)
     End Sub
 
     <Fact>

@@ -220,17 +220,26 @@ Public Class ProgramaTests
         Assert.True(New Geral.Base().LigacaoBaseDados(sLigacao, sServidor, sUser, sPassword, sBase, sIni))
         Assert.Equal("segredo|DEMO", sPassword & "|" & sBase)
 
-        ' Opened again, it shows what was saved even though the server browse fails here; Sair
-        ' leaves the file as it was.
+        ' Opened again, it shows what was saved even though the server browse fails here; a server
+        ' that does not answer shows why and keeps the list; Sair leaves the file as it was.
         Dim sAntes As String = File.ReadAllText(sIni)
         Dim sVisto As String = Nothing
+        Dim lMensagens As New List(Of String)
         Ajuda.QuandoAbrir(Of Geral.frmSql)(Sub(f)
                                                sVisto = String.Join("|", f.cb_Servidor.Text, f.campo_username.Text, f.campo_password.Text, f.cb_BaseDeDados.Text)
-                                               f.cb_Servidor.Text = "outro"
+                                               f.cb_Servidor.Text = "127.0.0.1," & Ajuda.PortaLivre()
+                                               Ajuda.FecharMensagem(lMensagens)
+                                               f.campo_password.Focus()
+                                               f.cb_BaseDeDados.Focus()
+                                               sVisto &= "|" & f.cb_BaseDeDados.Items.Count
                                                f.btSair.PerformClick()
                                            End Sub)
         Assert.False(New Geral.cl_SqlConnection().Connection_Show(sIni))
-        Assert.Equal("127.0.0.1," & oBd.Porta & "|sa|segredo|DEMO", sVisto)
+        Assert.Equal("127.0.0.1," & oBd.Porta & "|sa|segredo|DEMO|2", sVisto)
+        Assert.Equal({"Ligação ao servidor SQL"}, lMensagens)
+        Assert.Equal(sAntes, File.ReadAllText(sIni))
+        Ajuda.QuandoAbrir(Of Geral.frmSql)(Sub(f) f.btSair.PerformClick())
+        Assert.False(New Geral.Base().Ligacaodados_Criar(sIni))
         Assert.Equal(sAntes, File.ReadAllText(sIni))
     End Sub
 

@@ -183,6 +183,8 @@ Public Class Base
 
         Dim myfrmSql As New frmSql
         myfrmSql.ShowDialog()
+        ' Sair leaves the stored settings as they were.
+        If myfrmSql.Saida = -1 Then Return False
 
         Try
             Dim myini As New Geral.ini With {

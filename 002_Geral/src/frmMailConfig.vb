@@ -68,7 +68,7 @@ Public Class frmMailConfig
                 tb_password.Text = BaseDados.Desencripta(PasswordCorrect)
             End If
 
-            tb_password.Enabled = False
+            tb_password.Enabled = True
 
         Else
 

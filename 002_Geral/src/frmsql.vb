@@ -144,33 +144,39 @@ Public Class frmSql
         Dim ConexionString As String = cn_builder.ToString()
         If Not String.IsNullOrWhiteSpace(ConexionString) Then
 
-            Using conexao As New SqlConnection(ConexionString)
-                conexao.Open()
+            ' A wrong login or an unreachable server is shown, and the list stays as it was.
+            Try
+                Using conexao As New SqlConnection(ConexionString)
+                    conexao.Open()
 
-                Dim StrComando As String
-                StrComando = "Select  Name From master.sys.databases Where Name Not In('master','tempdb','model','msdb') order by name;  "
+                    Dim StrComando As String
+                    StrComando = "Select  Name From master.sys.databases Where Name Not In('master','tempdb','model','msdb') order by name;  "
 
-                Using comando As New SqlCommand
+                    Using comando As New SqlCommand
 
-                    comando.Connection = conexao
-                    comando.CommandType = Data.CommandType.Text
-                    comando.CommandText = StrComando
+                        comando.Connection = conexao
+                        comando.CommandType = Data.CommandType.Text
+                        comando.CommandText = StrComando
 
-                    Using dr = comando.ExecuteReader
-                        ' Cleared only once the query has run, so a failed connection leaves the
-                        ' previous list.
-                        cb_BaseDeDados.Items.Clear()
-                        Do While dr.Read()
+                        Using dr = comando.ExecuteReader
+                            ' Cleared only once the query has run, so a failed connection leaves the
+                            ' previous list.
+                            cb_BaseDeDados.Items.Clear()
+                            Do While dr.Read()
 
-                            cb_BaseDeDados.Items.Add(dr.GetString(0))
+                                cb_BaseDeDados.Items.Add(dr.GetString(0))
 
-                        Loop
+                            Loop
+                        End Using
                     End Using
+
+                    conexao.Close()
+
                 End Using
-
-                conexao.Close()
-
-            End Using
+            Catch ex As Exception
+                MsgBox(ex.Message.ToString, MsgBoxStyle.Critical, "Ligação ao servidor SQL")
+                Return False
+            End Try
         End If
 
         Return True

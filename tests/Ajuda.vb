@@ -36,9 +36,10 @@ Public Module Ajuda
     ''' <summary>
     ''' Runs acao on the first visible form of type T as soon as it shows: this is how the tests
     ''' answer the dialogs that the code opens with ShowDialog. sTipo narrows it to forms whose
-    ''' type has that name (the message box's form is not public).
+    ''' type has that name (the message box's form is not public). Stopping the timer that it
+    ''' returns stops the wait.
     ''' </summary>
-    Public Sub QuandoAbrir(Of T As Form)(ByVal acao As Action(Of T), Optional ByVal sTipo As String = Nothing)
+    Public Function QuandoAbrir(Of T As Form)(ByVal acao As Action(Of T), Optional ByVal sTipo As String = Nothing) As Timer
         Dim oTimer As New Timer With {.Interval = 50}
         Dim lJaAbertas As List(Of T) = Application.OpenForms.OfType(Of T)().ToList
         AddHandler oTimer.Tick, Sub()
@@ -49,17 +50,18 @@ Public Module Ajuda
                                     acao(oForm)
                                 End Sub
         oTimer.Start()
-    End Sub
+        Return oTimer
+    End Function
 
     ''' <summary>
     ''' Closes the next message box (MsgBox) and counts it in lMensagens.
     ''' </summary>
-    Public Sub FecharMensagem(ByVal lMensagens As List(Of String))
-        QuandoAbrir(Of Form)(Sub(f)
-                                 lMensagens.Add(f.Text)
-                                 f.Close()
-                             End Sub, "MessageBoxForm")
-    End Sub
+    Public Function FecharMensagem(ByVal lMensagens As List(Of String)) As Timer
+        Return QuandoAbrir(Of Form)(Sub(f)
+                                        lMensagens.Add(f.Text)
+                                        f.Close()
+                                    End Sub, "MessageBoxForm")
+    End Function
 
     ''' <summary>
     ''' The checkout's root folder, where AdmTools.sln is.

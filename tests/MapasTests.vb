@@ -110,6 +110,50 @@ Public Class MapasTests
     End Sub
 
     <Fact>
+    Public Sub ExecutaMapa_ImpressoraEscolhida_CancelarNaoImprime()
+        For Each bImprime As Boolean In {False, True}
+            Dim oMapa As Geral.Cristal2013 = NovoMapa("Vendas.rpt")
+            oMapa.Destino = Geral.Cristal2013.TipoDestino.Impressora
+            oMapa.PodeMudarImpressora = True
+            oMapa.Parametros.Rows.Add("01CLIENTE", Nothing, Nothing, "C007")
+            Ajuda.QuandoAbrir(Of Form)(Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text = If(bImprime, "OK", "Cancel")).PerformClick(), "DialogForm")
+            Assert.Equal(bImprime, oMapa.ExecutaMapa())
+            Assert.Equal(bImprime, File.Exists(sImpresso))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ExecutaMapa_ParaPdf_MapaSemTitulo()
+        Dim sPasta As String = Ajuda.PastaTemporaria() & "/"
+        File.WriteAllText(sPasta & "SemTitulo.rpt", "<report><connection server=""(local)"" database=""DEMO"" /></report>")
+        Dim oMapa As Geral.Cristal2013 = NovoMapa("SemTitulo.rpt")
+        oMapa.PercursoMapa = sPasta
+        oMapa.Destino = Geral.Cristal2013.TipoDestino.Pdf
+        Dim sProposto As String = Nothing
+        Ajuda.QuandoAbrir(Of Form)(Sub(f)
+                                       Dim oNome As ComboBox = f.Controls.OfType(Of ComboBox).First(Function(c) c.Text.EndsWith(".pdf"))
+                                       sProposto = oNome.Text
+                                       oNome.Text = sPasta & "mapa.pdf"
+                                       f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
+                                   End Sub, "DialogForm")
+        Assert.True(oMapa.ExecutaMapa())
+        Assert.Equal(".pdf", sProposto)
+        Assert.True(File.Exists(sPasta & "mapa.pdf"))
+    End Sub
+
+    <Fact>
+    Public Sub Cristal_ImprimeSemPerguntarPorParametro()
+        If File.Exists(sImpresso) Then File.Delete(sImpresso)
+        Dim oMapa As New Geral.Cristal With {.NomeDoMapa = Path.Combine(Ajuda.Raiz(), "stubs", "CrystalDecisions", "sample", "Vendas.rpt")}
+        Dim lMensagens As New List(Of String)
+        Dim oVigia As Timer = Ajuda.FecharMensagem(lMensagens)
+        Assert.True(oMapa.ExtraiMapa())
+        oVigia.Stop()
+        Assert.Empty(lMensagens)
+        Assert.Contains("Parâmetro 01Cliente = 123456789", File.ReadAllText(sImpresso))
+    End Sub
+
+    <Fact>
     Public Sub Inicializar_FalsoParaUmMapaQueNaoExiste()
         Dim lMensagens As New List(Of String)
         Ajuda.FecharMensagem(lMensagens)

@@ -283,8 +283,8 @@ Public Class Cristal2013
     End Function
     ''' <summary>
     ''' Gives each report parameter a value without showing a dialog, taking the values from
-    ''' Parametros by upper-cased name. Errors only show a message. The method still returns True,
-    ''' so ExecutaMapa goes on to the output.
+    ''' Parametros by upper-cased name. An error shows a message and returns False, so ExecutaMapa
+    ''' makes no output.
     ''' </summary>
     Private Function AtribuirParametros() As Boolean
         Dim sTipo As String
@@ -327,6 +327,7 @@ Public Class Cristal2013
             Next
         Catch ex As Exception
             MsgBox(ex.Message.ToString(), MsgBoxStyle.OkOnly)
+            Return False
         End Try
 
 
@@ -774,7 +775,6 @@ Public Class Cristal2013
             Return True
         Catch ex As Exception
             MsgBox("Não foi possivel ligar o mapa a base de dados !" & vbNewLine & ex.Message.ToString(), MsgBoxStyle.Critical, "Erro")
-            MsgBox("Não foi possivel ligar o mapa a base de dados !" & vbNewLine & ex.Message.ToString(), MsgBoxStyle.Critical, "Erro")
             Return False
         End Try
 
@@ -862,10 +862,10 @@ Public Class Cristal2013
             With FileDialog
                 .AddExtension = True
                 .DefaultExt = ".xlsx"
-                .Filter = "Ficheiro Excel|.xlxs"
+                .Filter = "Ficheiro Excel|*.xlsx"
                 .FilterIndex = 0
                 .RestoreDirectory = True
-                .FileName = myMapa.SummaryInfo.ReportTitle.ToString() & ".xlsx"
+                .FileName = myMapa.SummaryInfo.ReportTitle & ".xlsx"
             End With
             If FileDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 myMapa.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.ExcelWorkbook, FileDialog.FileName)
@@ -878,6 +878,7 @@ Public Class Cristal2013
             End If
 
         Catch ex As Exception
+            MsgBox("Erro ao exportar o mapa !" & vbNewLine & ex.Message.ToString(), MsgBoxStyle.Critical, "Erro")
             Return False
         End Try
     End Function
@@ -890,10 +891,10 @@ Public Class Cristal2013
             With FileDialog
                 .AddExtension = True
                 .DefaultExt = ".PDF"
-                .Filter = "Ficheiro PDF|.PDF"
+                .Filter = "Ficheiro PDF|*.PDF"
                 .FilterIndex = 0
                 .RestoreDirectory = True
-                .FileName = myMapa.SummaryInfo.ReportTitle.ToString() & ".pdf"
+                .FileName = myMapa.SummaryInfo.ReportTitle & ".pdf"
             End With
             If FileDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 myMapa.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, FileDialog.FileName)
@@ -918,7 +919,8 @@ Public Class Cristal2013
             ' the printer is NomeImpressora.
             If myPodeMudarImpressora Then
                 Dim prtdgl As New PrintDialog
-                prtdgl.ShowDialog()
+                ' Cancelling the print dialog prints nothing.
+                If prtdgl.ShowDialog() <> DialogResult.OK Then Return False
                 printerSettings.PrinterName = prtdgl.PrinterSettings.PrinterName
                 pageSettings.PrinterSettings = prtdgl.PrinterSettings
 
@@ -941,10 +943,10 @@ Public Class Cristal2013
             With FileDialog
                 .AddExtension = True
                 .DefaultExt = ".docx"
-                .Filter = "Ficheiro Word|.docx"
+                .Filter = "Ficheiro Word|*.docx"
                 .FilterIndex = 0
                 .RestoreDirectory = True
-                .FileName = myMapa.SummaryInfo.ReportTitle.ToString() & ".docx"
+                .FileName = myMapa.SummaryInfo.ReportTitle & ".docx"
             End With
             If FileDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 myMapa.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.WordForWindows, FileDialog.FileName)

@@ -65,7 +65,8 @@ Public Class FrmMapaPedidos
       Try
         result = cur.GetValue("mykey").ToString
       Catch ex As Exception
-        result = ""
+        ' Closing the list without a choice keeps what the field holds.
+        Exit Sub
       End Try
     End With
 
@@ -99,7 +100,7 @@ Public Class FrmMapaPedidos
 
         ' The second half of a range shares the row, because LinhaNumero rises only once per call.
         ' Its controls take the suffix "_1".
-        CriarLabel(sTitulo & "_1", " até ", 1)
+        CriarLabel(sTitulo & "_1", Strings.Left(sNome, 2) & " até ", 1)
         CriarTXT(sTitulo & "_1", "", 1, sTexto1)
         If Not sLista1 = "" Then CriarBotao(sTitulo + "_1", 1, sLista1)
       Case TipoCampo.nu_TextBox

@@ -57,6 +57,7 @@ Public Class Cristal
                     Return False
                 End If
             Else
+                myMapa.Close()
                 Return False
             End If
         Else
@@ -68,8 +69,6 @@ Public Class Cristal
     Private Function AtribuirParametros() As Boolean
 
         For Each myParameters As ParameterField In myMapa.ParameterFields
-            MsgBox("Nome =" & myParameters.Name.ToString & Chr(13) + Chr(10) _
-                   & "PromptText=" & myParameters.PromptText.ToString)
             myParameters.CurrentValues.AddValue("123456789")
         Next
 
@@ -111,6 +110,7 @@ Public Class Cristal
             myMapa.Close()
             Return True
         Catch ex As Exception
+            myMapa.Close()
             Return False
         End Try
 

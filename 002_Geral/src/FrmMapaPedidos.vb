@@ -53,7 +53,7 @@ Public Class FrmMapaPedidos
 
     ' The clicked button must still be ActiveControl here, because the handler ignores its sender.
     ' The button's Tag holds the data source for the list.
-    tb = Dados.DataTable_Get(CType(Me.ActiveControl, Control).Tag)
+    tb = Dados.DataTable_Get(Me.ActiveControl.Tag)
     With l
       .Titulo = ""
       .LarguraDaJanela = 650
@@ -133,13 +133,12 @@ Public Class FrmMapaPedidos
     Try
       Dim comboBoxControl As New ComboBox With {
         .Name = "cb_" & sTitulo,
-        .Top = LinhaNumero * 30,
+        .Top = LinhaNumero * AlturaEntreCampos,
         .Width = iComprimento,
         .DataSource = lLista,
         .Left = txt_left
       }
-      Dim controlNuverCtr1 As ComboBox = comboBoxControl
-      Controls.Add(controlNuverCtr1)
+      Controls.Add(comboBoxControl)
       Return True
     Catch ex As Exception
       MsgBox(ex.Message.ToString, vbCritical, "Emissor de Mapas")
@@ -151,21 +150,20 @@ Public Class FrmMapaPedidos
     Try
       Dim labelControl As New Label With {
         .Name = "lb_" & sTitulo,
-        .Top = LinhaNumero * 30,
+        .Top = LinhaNumero * AlturaEntreCampos,
         .Text = Mid(sNome, 3),
         .Width = lb_width,
         .BorderStyle = BorderStyle.None,
         .Tag = sTitulo
       }
-      Dim controlNuverLbl1 As Label = labelControl
-      Controls.Add(controlNuverLbl1)
+      Controls.Add(labelControl)
 
       Select Case iPosicao
         Case 0
-          controlNuverLbl1.Left = lb_left
+          labelControl.Left = lb_left
         Case 1
-          controlNuverLbl1.Left = lb1_left
-          controlNuverLbl1.Width = 30
+          labelControl.Left = lb1_left
+          labelControl.Width = lb1_width
       End Select
       Return True
     Catch ex As Exception
@@ -208,9 +206,9 @@ Public Class FrmMapaPedidos
 
   Private Function CriarBotao(ByVal sTitulo As String, ByVal iPosicao As Integer, ByVal sSql As String) As Boolean
     Try
-      Dim radioControl1 As New Button With {
+      Dim buttonControl As New Button With {
         .Name = "bt_" & sTitulo,
-        .Top = (LinhaNumero * 30) - 1,
+        .Top = (LinhaNumero * AlturaEntreCampos) - 1,
         .Left = bt_left,
         .Height = bt_Height,
         .Width = bt_width,
@@ -219,18 +217,17 @@ Public Class FrmMapaPedidos
       }
 
       ' The lambda calls ClickBotoes, which finds its button through ActiveControl.
-      AddHandler radioControl1.Click, Sub()
+      AddHandler buttonControl.Click, Sub()
                                         ClickBotoes()
                                       End Sub
 
-      Dim controlNuverCtr1 As Button = radioControl1
-      Controls.Add(controlNuverCtr1)
+      Controls.Add(buttonControl)
 
       Select Case iPosicao
         Case 0
-          controlNuverCtr1.Left = bt_left
+          buttonControl.Left = bt_left
         Case 1
-          controlNuverCtr1.Left = bt1_left
+          buttonControl.Left = bt1_left
       End Select
 
       Return True
@@ -244,19 +241,18 @@ Public Class FrmMapaPedidos
     Try
       Dim dateTimePickerControl As New DateTimePicker With {
         .Name = "dt_" & sTitulo,
-        .Top = LinhaNumero * 30,
+        .Top = LinhaNumero * AlturaEntreCampos,
         .Format = DateTimePickerFormat.Short,
         .Text = sTexto,
         .Width = txt_width
     }
-      Dim controlNuverCtr1 As DateTimePicker = dateTimePickerControl
-      Controls.Add(controlNuverCtr1)
+      Controls.Add(dateTimePickerControl)
 
       Select Case iposicao
         Case 0
-          controlNuverCtr1.Left = txt_left
+          dateTimePickerControl.Left = txt_left
         Case 1
-          controlNuverCtr1.Left = txt1_left
+          dateTimePickerControl.Left = txt1_left
       End Select
 
       Return True
@@ -267,21 +263,20 @@ Public Class FrmMapaPedidos
   End Function
   Private Function CriarTXT(ByVal sTitulo As String, ByVal sNome As String, ByVal iposicao As Integer, ByVal sTexto As String) As Boolean
     Try
-      Dim txt1 As New TextBox With {
+      Dim textBoxControl As New TextBox With {
         .Name = "tb_" & sTitulo,
-        .Top = LinhaNumero * 30,
+        .Top = LinhaNumero * AlturaEntreCampos,
         .Width = txt_width,
         .Text = sTexto,
         .BorderStyle = BorderStyle.FixedSingle
     }
-      Dim controlNuverLbl1 As TextBox = txt1
-      Controls.Add(controlNuverLbl1)
+      Controls.Add(textBoxControl)
 
       Select Case iposicao
         Case 0
-          controlNuverLbl1.Left = txt_left
+          textBoxControl.Left = txt_left
         Case 1
-          controlNuverLbl1.Left = txt1_left
+          textBoxControl.Left = txt1_left
       End Select
       Return True
     Catch ex As Exception

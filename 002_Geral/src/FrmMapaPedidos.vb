@@ -178,21 +178,21 @@ Public Class FrmMapaPedidos
 
   End Sub
   Private Sub bt_Ecran_Click(sender As Object, e As EventArgs) Handles bt_Ecran.Click
-    saida = 1
+    saida = Cristal2013.TipoDestino.Ecran
     ' Hide rather than Close, so the form and its created fields stay available while the caller
     ' reads saida.
     Hide()
   End Sub
   Private Sub bt_Excel_Click(sender As Object, e As EventArgs) Handles bt_Excel.Click
-    saida = 4
+    saida = Cristal2013.TipoDestino.Excell
     Hide()
   End Sub
   Private Sub bt_Impressora_Click(sender As Object, e As EventArgs) Handles bt_Impressora.Click
-    saida = 2
+    saida = Cristal2013.TipoDestino.Impressora
     Hide()
   End Sub
   Private Sub bt_Pdf_Click(sender As Object, e As EventArgs) Handles bt_Pdf.Click
-    saida = 3
+    saida = Cristal2013.TipoDestino.Pdf
     Hide()
   End Sub
   Private Sub bt_sair_Click(sender As Object, e As EventArgs) Handles bt_sair.Click
@@ -200,7 +200,7 @@ Public Class FrmMapaPedidos
     Hide()
   End Sub
   Private Sub bt_Word_Click(sender As Object, e As EventArgs) Handles bt_Word.Click
-    saida = 5
+    saida = Cristal2013.TipoDestino.Word
     Hide()
   End Sub
 

@@ -10,18 +10,18 @@ Public Class frmDestino
     End Sub
 
     Private Sub bt_Ecran_Click(sender As System.Object, e As System.EventArgs) Handles bt_Ecran.Click
-        saida = 1
+        saida = Cristal2013.TipoDestino.Ecran
         Me.Close()
     End Sub
 
     Private Sub bt_impressora_Click(sender As System.Object, e As System.EventArgs) Handles bt_impressora.Click
-        saida = 2
+        saida = Cristal2013.TipoDestino.Impressora
         Me.Close()
 
     End Sub
 
     Private Sub bt_pdf_Click(sender As System.Object, e As System.EventArgs) Handles bt_pdf.Click
-        saida = 3
+        saida = Cristal2013.TipoDestino.Pdf
         Me.Close()
     End Sub
 

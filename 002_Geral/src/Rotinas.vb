@@ -30,17 +30,17 @@ Module Rotinas
     ''' <param name="Valor">Valor a converter</param>
     Public Function transformaEmInteiro(ByVal Valor) As Integer
 
-        Dim Valor_Saida As String = String.Empty
+        Dim Valor_Saida As Integer
 
         Try
             ' CInt rounds half to even with the current culture, so where '.' is the decimal
             ' separator "2.5" gives 2 and "3.5" gives 4.
             Valor_Saida = CInt(Valor.ToString)
         Catch ex As Exception
-            Valor_Saida = CInt(0)
+            Valor_Saida = 0
         End Try
 
-        Return CInt(Valor_Saida)
+        Return Valor_Saida
 
     End Function
 

@@ -22,8 +22,7 @@ Public Class FrmLista
     ''' </summary>
     Public Function Lista_Act() As Boolean
 
-        Dim Grid As Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl = ListaGrid
-        With Grid
+        With ListaGrid
             .GridVisualStyles = Syncfusion.Windows.Forms.GridVisualStyles.Metro
             .EnableAutoSize = True
             .AllowedOptimizations = EngineOptimizations.DisableCounters

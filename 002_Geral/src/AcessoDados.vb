@@ -194,28 +194,24 @@ Public Class AcessoDados
     Private Function Imagem_To_Stream(ByVal sfileName As String) As Byte()
         Dim ms As New MemoryStream
         Dim bmpImagem As Bitmap
-        Do
 
-            Try
-                bmpImagem = New Bitmap(sfileName)
+        Try
+            bmpImagem = New Bitmap(sfileName)
 
-                ' Only a name ending in PNG, in any case, keeps PNG encoding. Every other
-                ' extension is saved as JPEG.
-                Select Case UCase(Microsoft.VisualBasic.Right(sfileName, 3))
-                    Case "PNG"
-                        bmpImagem.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
-                    Case Else
-                        bmpImagem.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
-                End Select
-                bmpImagem.Dispose()
+            ' Only a name ending in PNG, in any case, keeps PNG encoding. Every other
+            ' extension is saved as JPEG.
+            Select Case UCase(Microsoft.VisualBasic.Right(sfileName, 3))
+                Case "PNG"
+                    bmpImagem.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
+                Case Else
+                    bmpImagem.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
+            End Select
+            bmpImagem.Dispose()
 
-            Catch ex As Exception
-                myMensagem = ex.Message.ToString
-                Return Nothing
-            End Try
-            Exit Do
-
-        Loop
+        Catch ex As Exception
+            myMensagem = ex.Message.ToString
+            Return Nothing
+        End Try
 
         Return ms.ToArray
     End Function

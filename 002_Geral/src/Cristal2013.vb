@@ -705,7 +705,7 @@ Public Class Cristal2013
 
             Return True
         Catch ex As Exception
-            MsgBox("O mapa indicado não existe(" & vbNewLine & myPercursoMapa & myNomeMapa & ") !", MsgBoxStyle.Critical)
+            MsgBox(ErrosCrystal_001 & "(" & vbNewLine & myPercursoMapa & myNomeMapa & ") !", MsgBoxStyle.Critical)
             Return False
         End Try
 
@@ -774,7 +774,7 @@ Public Class Cristal2013
             Next
             Return True
         Catch ex As Exception
-            MsgBox("Não foi possivel ligar o mapa a base de dados !" & vbNewLine & ex.Message.ToString(), MsgBoxStyle.Critical, "Erro")
+            MsgBox(ErrosCrystal_002 & vbNewLine & ex.Message.ToString(), MsgBoxStyle.Critical, "Erro")
             Return False
         End Try
 

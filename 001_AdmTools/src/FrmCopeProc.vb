@@ -133,12 +133,12 @@ Public Class FrmCopeProc
         ' The folder is required. It is saved to the ini before processing, so the next opening
         ' restores it.
         If Tb_Folder.Text = "" Then
-            MsgBox("Pasta obrigatória!", MsgBoxStyle.Information, "Adm Tools")
+            MsgBox("Pasta obrigatória!", MsgBoxStyle.Information, sNomeAplicacao)
             Exit Sub
         End If
         ' The year is converted to Short below, so an empty or non-numeric year stops here.
         If Not IsNumeric(Tb_Ano.Text) Then
-            MsgBox("Ano obrigatório!", MsgBoxStyle.Information, "Adm Tools")
+            MsgBox("Ano obrigatório!", MsgBoxStyle.Information, sNomeAplicacao)
             Exit Sub
         End If
 
@@ -381,7 +381,7 @@ Public Class FrmCopeProc
             End Using
         End If
 
-        MsgBox("Processamento Concluído!", MsgBoxStyle.Information, "Adm Tools")
+        MsgBox("Processamento Concluído!", MsgBoxStyle.Information, sNomeAplicacao)
         ' Month and year go back to today after each run; the folder is kept.
         LimpaForm()
     End Sub

@@ -35,10 +35,10 @@ Public Class DefinicoesTests
                                                  f.tb_Empresa.Text = "OUTRA"
                                                  f.EscolheDirectoria.SelectedPath = sPastaLog
                                                  Ajuda.QuandoAbrir(Of Form)(Sub(d) d.CancelButton.PerformClick(), "DialogForm")
-                                                 f.Button1.PerformClick()
+                                                 f.bt_Log.PerformClick()
                                                  sDepoisDeCancelar = f.tb_Log.Text
                                                  Ajuda.QuandoAbrir(Of Form)(Sub(d) d.AcceptButton.PerformClick(), "DialogForm")
-                                                 f.Button1.PerformClick()
+                                                 f.bt_Log.PerformClick()
                                                  f.bt_Confirmar.PerformClick()
                                              End Sub)
         Using oForm As New Geral.Sage100C With {.FicheiroIni = sFicheiro}

@@ -35,7 +35,7 @@ Partial Class Sage100C
         Me.tb_Password = New System.Windows.Forms.TextBox()
         Me.logo = New System.Windows.Forms.PictureBox()
         Me.bt_Sage = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.bt_Log = New System.Windows.Forms.Button()
         Me.EscolheDirectoria = New System.Windows.Forms.FolderBrowserDialog()
         Me.bt_Confirmar = New System.Windows.Forms.Button()
         Me.bt_Sair = New System.Windows.Forms.Button()
@@ -158,14 +158,14 @@ Partial Class Sage100C
         Me.bt_Sage.Text = "..."
         Me.bt_Sage.UseVisualStyleBackColor = True
         '
-        'Button1
+        'bt_Log
         '
-        Me.Button1.Location = New System.Drawing.Point(557, 131)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(24, 24)
-        Me.Button1.TabIndex = 14
-        Me.Button1.Text = "..."
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.bt_Log.Location = New System.Drawing.Point(557, 131)
+        Me.bt_Log.Name = "bt_Log"
+        Me.bt_Log.Size = New System.Drawing.Size(24, 24)
+        Me.bt_Log.TabIndex = 14
+        Me.bt_Log.Text = "..."
+        Me.bt_Log.UseVisualStyleBackColor = True
         '
         'bt_Confirmar
         '
@@ -195,7 +195,7 @@ Partial Class Sage100C
         Me.ClientSize = New System.Drawing.Size(606, 360)
         Me.Controls.Add(Me.bt_Sair)
         Me.Controls.Add(Me.bt_Confirmar)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.bt_Log)
         Me.Controls.Add(Me.bt_Sage)
         Me.Controls.Add(Me.tb_Password)
         Me.Controls.Add(Me.tb_Utilizador)
@@ -229,7 +229,7 @@ Partial Class Sage100C
     Friend WithEvents tb_Utilizador As System.Windows.Forms.TextBox
     Friend WithEvents tb_Password As System.Windows.Forms.TextBox
     Friend WithEvents bt_Sage As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents bt_Log As System.Windows.Forms.Button
     Friend WithEvents EscolheDirectoria As System.Windows.Forms.FolderBrowserDialog
     Friend WithEvents bt_Confirmar As System.Windows.Forms.Button
     Friend WithEvents bt_Sair As System.Windows.Forms.Button

@@ -62,13 +62,13 @@ Public Class Sage100C
     Private Sub bt_Sage_Click(sender As Object, e As EventArgs) Handles bt_Sage.Click
         ' The dialog opens at this folder, and its new-folder button is hidden.
         EscolheDirectoria.SelectedPath = "C:\Users\All Users\Sage\2070\100c"
-            EscolheDirectoria.ShowNewFolderButton = False
-            ' Cancelling leaves the current path unchanged.
-            If EscolheDirectoria.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                tb_Percurso.Text = EscolheDirectoria.SelectedPath
-            End If
+        EscolheDirectoria.ShowNewFolderButton = False
+        ' Cancelling leaves the current path unchanged.
+        If EscolheDirectoria.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            tb_Percurso.Text = EscolheDirectoria.SelectedPath
+        End If
     End Sub
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub bt_Log_Click(sender As Object, e As EventArgs) Handles bt_Log.Click
         ' The log folder, picked in the same dialog. Cancelling leaves the current path unchanged.
         If EscolheDirectoria.ShowDialog() = Windows.Forms.DialogResult.OK Then
             tb_Log.Text = EscolheDirectoria.SelectedPath

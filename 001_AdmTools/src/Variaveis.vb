@@ -7,5 +7,5 @@ Module Variaveis
     ''' Color cannot be Const, so these alert colours stay assignable shared fields.
     ''' </summary>
     Public myboxAlertBackColor As Color = Color.FromArgb(0, 115, 198)
-    Public myboxAlertForekColor As Color = Color.White
+    Public myboxAlertForeColor As Color = Color.White
 End Module

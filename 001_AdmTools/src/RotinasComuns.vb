@@ -288,18 +288,18 @@ Module RotinasComuns
 
         ' AtualizaSaldo
 
-        Dim sSaldo As Decimal
+        Dim dSaldo As Decimal
         Dim sValor As String
         Dim TabelaCategoria As DataTable
 
         ' Week 1's closing value becomes week 2's opening 01_01. Week 1's own 01_01 is never
         ' written here, so it must already be stored, and week 5's closing value is carried
         ' nowhere.
-        sSaldo = MatrizCartAnterior(1) - MatrizProjecaoCartAtual(1)
+        dSaldo = MatrizCartAnterior(1) - MatrizProjecaoCartAtual(1)
         sValor = "01_01"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
         ' Only the Semana2 column is changed, and the other weeks keep their stored values.
-        TabelaCategoria.Rows(0).Item("Semana2") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana2") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
 
@@ -315,10 +315,10 @@ Module RotinasComuns
         MatrizTotalSemana(4) = MyTable.Rows(0).Item("Semana4")
         MatrizTotalSemana(5) = MyTable.Rows(0).Item("Semana5")
 
-        sSaldo = MatrizTotalSemana(2)
+        dSaldo = MatrizTotalSemana(2)
         sValor = "01_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana2") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana2") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         ' The TES and receivable arrays are reused from the first pass without being read again.
@@ -330,26 +330,26 @@ Module RotinasComuns
         MatrizCartAnterior(5) = MatrizTotalSemana(5) + MatrizTESSemana(5)
 
 
-        sSaldo = MatrizCartAnterior(2)
+        dSaldo = MatrizCartAnterior(2)
         sValor = "03_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana2") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana2") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         ' This is week 2's closing value, and the same figure is carried into week 3 next.
-        sSaldo = MatrizCartAnterior(2) - MatrizProjecaoCartAtual(2)
+        dSaldo = MatrizCartAnterior(2) - MatrizProjecaoCartAtual(2)
         sValor = "05_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana2") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana2") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         'AtualizaSemana03 
-        sSaldo = MatrizCartAnterior(2) - MatrizProjecaoCartAtual(2)
+        dSaldo = MatrizCartAnterior(2) - MatrizProjecaoCartAtual(2)
         ' Weeks 3, 4 and 5 repeat the week 2 steps, each taking the previous week's closing value,
         ' so they must run in this order.
         sValor = "01_01"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana3") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana3") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         sCATS = "01"
@@ -362,10 +362,10 @@ Module RotinasComuns
         MatrizTotalSemana(4) = MyTable.Rows(0).Item("Semana4")
         MatrizTotalSemana(5) = MyTable.Rows(0).Item("Semana5")
 
-        sSaldo = MatrizTotalSemana(3)
+        dSaldo = MatrizTotalSemana(3)
         sValor = "01_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana3") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana3") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         MatrizCartAnterior(1) = MatrizTotalSemana(1) + MatrizTESSemana(1)
@@ -374,23 +374,23 @@ Module RotinasComuns
         MatrizCartAnterior(4) = MatrizTotalSemana(4) + MatrizTESSemana(4)
         MatrizCartAnterior(5) = MatrizTotalSemana(5) + MatrizTESSemana(5)
 
-        sSaldo = MatrizCartAnterior(3)
+        dSaldo = MatrizCartAnterior(3)
         sValor = "03_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana3") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana3") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
-        sSaldo = MatrizCartAnterior(3) - MatrizProjecaoCartAtual(3)
+        dSaldo = MatrizCartAnterior(3) - MatrizProjecaoCartAtual(3)
         sValor = "05_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana3") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana3") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         'AtualizaSemana04
-        sSaldo = MatrizCartAnterior(3) - MatrizProjecaoCartAtual(3)
+        dSaldo = MatrizCartAnterior(3) - MatrizProjecaoCartAtual(3)
         sValor = "01_01"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana4") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana4") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         sCATS = "01"
@@ -403,10 +403,10 @@ Module RotinasComuns
         MatrizTotalSemana(4) = MyTable.Rows(0).Item("Semana4")
         MatrizTotalSemana(5) = MyTable.Rows(0).Item("Semana5")
 
-        sSaldo = MatrizTotalSemana(4)
+        dSaldo = MatrizTotalSemana(4)
         sValor = "01_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana4") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana4") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         MatrizCartAnterior(1) = MatrizTotalSemana(1) + MatrizTESSemana(1)
@@ -415,23 +415,23 @@ Module RotinasComuns
         MatrizCartAnterior(4) = MatrizTotalSemana(4) + MatrizTESSemana(4)
         MatrizCartAnterior(5) = MatrizTotalSemana(5) + MatrizTESSemana(5)
 
-        sSaldo = MatrizCartAnterior(4)
+        dSaldo = MatrizCartAnterior(4)
         sValor = "03_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana4") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana4") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
-        sSaldo = MatrizCartAnterior(4) - MatrizProjecaoCartAtual(4)
+        dSaldo = MatrizCartAnterior(4) - MatrizProjecaoCartAtual(4)
         sValor = "05_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana4") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana4") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         'AtualizaSemana05
-        sSaldo = MatrizCartAnterior(4) - MatrizProjecaoCartAtual(4)
+        dSaldo = MatrizCartAnterior(4) - MatrizProjecaoCartAtual(4)
         sValor = "01_01"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana5") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana5") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         sCATS = "01"
@@ -444,10 +444,10 @@ Module RotinasComuns
         MatrizTotalSemana(4) = MyTable.Rows(0).Item("Semana4")
         MatrizTotalSemana(5) = MyTable.Rows(0).Item("Semana5")
 
-        sSaldo = MatrizTotalSemana(5)
+        dSaldo = MatrizTotalSemana(5)
         sValor = "01_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana5") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana5") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
         MatrizCartAnterior(1) = MatrizTotalSemana(1) + MatrizTESSemana(1)
@@ -456,16 +456,16 @@ Module RotinasComuns
         MatrizCartAnterior(4) = MatrizTotalSemana(4) + MatrizTESSemana(4)
         MatrizCartAnterior(5) = MatrizTotalSemana(5) + MatrizTESSemana(5)
 
-        sSaldo = MatrizCartAnterior(5)
+        dSaldo = MatrizCartAnterior(5)
         sValor = "03_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana5") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana5") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
-        sSaldo = MatrizCartAnterior(5) - MatrizProjecaoCartAtual(5)
+        dSaldo = MatrizCartAnterior(5) - MatrizProjecaoCartAtual(5)
         sValor = "05_99"
         TabelaCategoria = dados.LerUmValorTES(sData, sValor)
-        TabelaCategoria.Rows(0).Item("Semana5") = sSaldo
+        TabelaCategoria.Rows(0).Item("Semana5") = dSaldo
         dados.AtualizaValor(TabelaCategoria, sData, sValor)
 
     End Sub
